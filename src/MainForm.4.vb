@@ -342,11 +342,11 @@ Partial Public Class MainForm
 
     Private Sub UpdateKpiAndTabs()
         Dim total = _tasks.Count
-        Dim done = _tasks.Count(Function(t) t.Status = CaptureTaskStatus.Completed)
+        Dim done = _tasks.AsEnumerable().Count(Function(t) t.Status = CaptureTaskStatus.Completed)
         ' Differences are counted only for tasks with a baseline, whatever their status. Cancelled
         ' tasks appear only in the total.
-        Dim diffCount = _tasks.Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0)
-        Dim errors = _tasks.Count(Function(t) t.Status = CaptureTaskStatus.Failed)
+        Dim diffCount = _tasks.AsEnumerable().Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0)
+        Dim errors = _tasks.AsEnumerable().Count(Function(t) t.Status = CaptureTaskStatus.Failed)
 
         Dim pcCount = 0
         Dim tbCount = 0

@@ -120,8 +120,8 @@ Partial Public Class MainForm
             Await ImageDiffService.CompareTasksAsync(_tasks, baselineFolder, actualSaveFolder, tolerance, False, progress, _cts.Token)
             RefreshGridSortingAndSelection()
             UpdateKpiAndTabs()
-            Dim successCount = _tasks.Count(Function(item) item.Result = CaptureStatus.Success)
-            Dim diffCount = _tasks.Count(Function(item) item.HasDiff)
+            Dim successCount = _tasks.AsEnumerable().Count(Function(item) item.Result = CaptureStatus.Success)
+            Dim diffCount = _tasks.AsEnumerable().Count(Function(item) item.HasDiff)
             SetStatusText(String.Format("差分チェック完了（比較: {0}件 / 差分あり: {1}件）", successCount, diffCount))
         Catch ex As OperationCanceledException
             ' Cancellation only updates the status line and shows no dialog.

@@ -188,12 +188,12 @@ Partial Public Class MainForm
             RefreshGridSortingAndSelection()
             UpdateKpiAndTabs()
 
-            Dim successCount As Integer = _tasks.Count(Function(t) t.Status = CaptureTaskStatus.Completed)
+            Dim successCount As Integer = _tasks.AsEnumerable().Count(Function(t) t.Status = CaptureTaskStatus.Completed)
             ' Only tasks that have a baseline count as differences; a pixel count without a
             ' baseline is not reported as a change.
-            Dim diffCount As Integer = _tasks.Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0L)
-            Dim failedCount As Integer = _tasks.Count(Function(t) t.Status = CaptureTaskStatus.Failed)
-            Dim cancelledCount As Integer = _tasks.Count(Function(t) t.Status = CaptureTaskStatus.Cancelled)
+            Dim diffCount As Integer = _tasks.AsEnumerable().Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0L)
+            Dim failedCount As Integer = _tasks.AsEnumerable().Count(Function(t) t.Status = CaptureTaskStatus.Failed)
+            Dim cancelledCount As Integer = _tasks.AsEnumerable().Count(Function(t) t.Status = CaptureTaskStatus.Cancelled)
 
             ' Cancellation can end the batch normally with some tasks marked Cancelled, or it can
             ' surface as the exception caught below; both paths are reported.

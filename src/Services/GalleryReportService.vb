@@ -84,8 +84,8 @@ Namespace Services
             Dim totalShots As Integer = taskList.Count
             ' Counted per shot and only where a baseline exists, while a card's data-has-diff
             ' looks at DiffPixelCount alone, so the header count and the diff filter can differ.
-            Dim diffCount As Integer = taskList.Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0)
-            Dim majorCount As Integer = taskList.Count(Function(t) t.Severity = DiffSeverity.Major)
+            Dim diffCount As Integer = taskList.AsEnumerable().Count(Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0)
+            Dim majorCount As Integer = taskList.AsEnumerable().Count(Function(t) t.Severity = DiffSeverity.Major)
             ' Local time with no zone, for display only.
             Dim generatedAt As String = DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss")
 
