@@ -194,7 +194,7 @@ Public Class DiffDetailDialog
         ' Clip shows the image at actual size, with scrolling.
         Dim targetMode = If(_isFitMode, PictureSizeMode.Zoom, PictureSizeMode.Clip)
         btnToggleZoom.Text = If(_isFitMode, "表示：全体フィット", "表示：等倍スクロール")
-        SvgIconProvider.ApplyToButton(btnToggleZoom, If(_isFitMode, AppIconKey.ZoomFit, AppIconKey.Zoom100), 14)
+        SvgIconProvider.ApplyToButton(btnToggleZoom, If(_isFitMode, AppIconKey.ZoomFit, AppIconKey.ZoomActual), 14)
 
         picBefore.Properties.SizeMode = targetMode
         picAfter.Properties.SizeMode = targetMode

@@ -29,7 +29,7 @@ Partial Public Class MainForm
         SvgIconProvider.ApplyToBarItem(Me.bbiHelpCheckLatest, AppIconKey.UpdateCheckTeal, 16)
         SvgIconProvider.ApplyToBarItem(Me.bbiHelpOpenDalrilin, AppIconKey.GlobeAccent, 16)
         SvgIconProvider.ApplyToBarItem(Me.bbiHelpAbout, AppIconKey.InfoPrimary, 16)
-        SvgIconProvider.ApplyToBarItem(Me.bbiDalrilinCredit, AppIconKey.DalrilinLinkMuted, 14)
+        SvgIconProvider.ApplyToBarItem(Me.bbiDalrilinCredit, AppIconKey.SiriusLinkMuted, 14)
 
         ' URL一覧外枠右上の削除ボタンをゴミ箱アイコンに
         If Me.grpUrlInput.CustomHeaderButtons.Count > 0 Then

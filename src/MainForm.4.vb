@@ -106,8 +106,8 @@ Partial Public Class MainForm
         Dim mode = If(_isFitMode, PictureSizeMode.Zoom, PictureSizeMode.Clip)
         ' ツールバーボタンのキャプション・アイコンを現在モードに応じて更新する
         bbiToggleZoom.Caption = If(_isFitMode, "全体フィット", "等倍スクロール")
-        SvgIconProvider.ApplyToBarItem(bbiToggleZoom, If(_isFitMode, AppIconKey.Zoom100, AppIconKey.ZoomUp), 16)
-        SvgIconProvider.ApplyToBarItem(bbiPrevToggleZoom, If(_isFitMode, AppIconKey.Zoom100, AppIconKey.ZoomUp), 16)
+        SvgIconProvider.ApplyToBarItem(bbiToggleZoom, If(_isFitMode, AppIconKey.ZoomActual, AppIconKey.ZoomFit), 16)
+        SvgIconProvider.ApplyToBarItem(bbiPrevToggleZoom, If(_isFitMode, AppIconKey.ZoomActual, AppIconKey.ZoomFit), 16)
         picBefore.Properties.SizeMode = mode
         picAfter.Properties.SizeMode = mode
         picDiff.Properties.SizeMode = mode
@@ -229,7 +229,7 @@ Partial Public Class MainForm
         If chkSmartphone.Checked Then devices.Add(DevicePreset.CreateSmartphonePreset())
 
         ' Only index 1 means JPEG; every other value falls back to PNG.
-        Dim format As ImageOutputFormat = If(_outputFormatIndex = 1, ImageOutputFormat.JPEG, ImageOutputFormat.PNG)
+        Dim format As ImageOutputFormat = If(_outputFormatIndex = 1, ImageOutputFormat.Jpg, ImageOutputFormat.PNG)
         ' JPEG quality, page timeout and zero-diff saving are fixed here and cannot be set from
         ' the UI.
         Return New CaptureOptions() With {

@@ -75,7 +75,7 @@ Partial Public Class MainForm
         ' The list is rebuilt from the save folder when no task succeeded, or when any task has no
         ' path or a file outside that folder. An empty list always rebuilds, because Any is False
         ' on it.
-        If Not _tasks.Any(Function(task) task.Result = CaptureStatus.Success) OrElse Not _tasks.All(Function(task) Not String.IsNullOrEmpty(task.FilePath) AndAlso IsSameFolderPath(Path.GetDirectoryName(task.FilePath), actualSaveFolder)) Then
+        If Not _tasks.Any(Function(task) task.Status = CaptureTaskStatus.Completed) OrElse Not _tasks.All(Function(task) Not String.IsNullOrEmpty(task.OutputImagePath) AndAlso IsSameFolderPath(Path.GetDirectoryName(task.OutputImagePath), actualSaveFolder)) Then
             Try
                 PopulateTasksFromExistingFolder(actualSaveFolder)
             Catch ex As Exception
@@ -120,8 +120,8 @@ Partial Public Class MainForm
             Await ImageDiffService.CompareTasksAsync(_tasks, baselineFolder, actualSaveFolder, tolerance, False, progress, _cts.Token)
             RefreshGridSortingAndSelection()
             UpdateKpiAndTabs()
-            Dim successCount = _tasks.AsEnumerable().Count(Function(item) item.Result = CaptureStatus.Success)
-            Dim diffCount = _tasks.AsEnumerable().Count(Function(item) item.HasDiff)
+            Dim successCount = _tasks.AsEnumerable().Count(Function(item) item.Status = CaptureTaskStatus.Completed)
+            Dim diffCount = _tasks.AsEnumerable().Count(Function(item) item.HasBaseline AndAlso item.DiffPixelCount > 0)
             SetStatusText(String.Format("差分チェック完了（比較: {0}件 / 差分あり: {1}件）", successCount, diffCount))
         Catch ex As OperationCanceledException
             ' Cancellation only updates the status line and shows no dialog.

@@ -48,7 +48,7 @@ Partial Public Class MainForm
             ' 実処理を別タスクで実行（UI ブロックしない）
             outputPath = Await Task.Run(
                 Function() As String
-                    Return ReportService.CreateGallery(tasksSnapshot, outputFolder)
+                    Return GalleryReportService.GenerateGalleryHtml(tasksSnapshot, outputFolder)
                 End Function,
                 token
             )

@@ -380,4 +380,13 @@ Partial Public Class MainForm
 
 #End Region
 
+    ''' <summary>一括撮影・再撮影の進捗通知（UI スレッド）。差分比較のみの進捗表示と同じ。</summary>
+    Private Sub HandleCaptureProgressChanged(info As CaptureProgressInfo)
+        SetProgressValue(Math.Min(info.TotalCount, Math.Max(0, info.CompletedCount)), Math.Max(1, info.TotalCount), True)
+        If _isBusy Then
+            SetStatusText(info.StatusMessage)
+        End If
+        UpdateKpiAndTabs()
+    End Sub
+
 End Class

@@ -594,7 +594,7 @@ Partial Class MainForm
         Me.txtBaselineFolder.Dock = System.Windows.Forms.DockStyle.Top
         Me.txtBaselineFolder.Margin = New System.Windows.Forms.Padding(0)
         Me.txtBaselineFolder.Name = "txtBaselineFolder"
-        Me.txtBaselineFolder.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Ellipsis), New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Undo)})
+        Me.txtBaselineFolder.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Ellipsis), New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Delete)})
         Me.txtBaselineFolder.Properties.NullValuePrompt = "未指定（撮影のみ）"
         Me.txtBaselineFolder.Properties.NullValuePromptShowForEmptyValue = True
         Me.txtBaselineFolder.TabIndex = 0

@@ -296,7 +296,7 @@ Partial Public Class MainForm
     End Sub
 
     '// DPI が変更されたときに発生します。
-    Private Sub MainForm_DpiChanged(sender As Object, e As System.Windows.Forms.DpiChangedEventArgs) Handles Me.DpiChanged
+    Private Sub MainForm_DpiChanged(sender As Object, e As EventArgs) Handles Me.DpiChanged
         ' The event fires when the window moves to a monitor with a different scale factor, so the
         ' layout is recalculated for the new DPI.
         ApplyDpiLayoutAdjustments()

@@ -29,12 +29,12 @@ Namespace Services
         Public Shared Function GetDpiScale(targetForm As Form) As Double
             ' A missing form or a DeviceDpi of zero or less gives 1.0 rather than a zero or
             ' negative divisor.
-            If targetForm Is Nothing OrElse targetForm.DeviceDpi <= 0 Then
+            If targetForm Is Nothing OrElse CObj(targetForm).DeviceDpi <= 0 Then
                 Return 1.0
             End If
             ' Values below 96 dpi are raised to 1.0, so the scale never shrinks sizes. For
             ' example, 144 dpi gives 1.5 and 72 dpi gives 1.0.
-            Return Math.Max(1.0, targetForm.DeviceDpi / 96.0)
+            Return Math.Max(1.0, CObj(targetForm).DeviceDpi / 96.0)
         End Function
 
         ''' <summary>
