@@ -60,7 +60,11 @@ Namespace Microsoft.Web.WebView2.Core
                        "--disable-component-update --disable-sync --disable-quic --remote-debugging-port=0 " &
                        $"""--user-data-dir={userDataFolder}"" {options?.AdditionalArguments} about:blank"
             Dim env = New CoreWebView2Environment()
-            env.Browser = Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False})
+            ' Chromium's console chatter (D-Bus warnings and the like) is read and dropped.
+            env.Browser = Process.Start(New ProcessStartInfo(exe, args) With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            env.Browser.BeginOutputReadLine()
+            env.Browser.BeginErrorReadLine()
             Try
                 ' Chromium writes "port\n/devtools/browser/<id>" once it listens.
                 Dim lines As String() = Nothing
