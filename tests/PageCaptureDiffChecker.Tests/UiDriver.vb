@@ -13,6 +13,9 @@ Public Module UiDriver
     ''' </summary>
     Private ReadOnly UiContext As SynchronizationContext = StartUiThread()
 
+    ''' <summary>The AnswerDialogs polls of the running test; stopped when its body ends so they cannot answer the next test's windows.</summary>
+    Private ReadOnly ActivePolls As New List(Of Timer)
+
     Private Function StartUiThread() As SynchronizationContext
         Dim ready As New ManualResetEventSlim()
         Dim context As SynchronizationContext = Nothing
@@ -40,6 +43,10 @@ Public Module UiDriver
                 Catch ex As Exception
                     failure = ex
                 Finally
+                    For Each poll In ActivePolls
+                        poll.Dispose()
+                    Next
+                    ActivePolls.Clear()
                     For Each openForm In Application.OpenForms.Cast(Of Form)().ToList()
                         openForm.Dispose()
                     Next
@@ -115,6 +122,7 @@ Public Module UiDriver
                 Next
             End Sub
         poll.Start()
+        ActivePolls.Add(poll)
         Return answered
     End Function
 
