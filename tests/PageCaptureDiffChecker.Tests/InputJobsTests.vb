@@ -235,11 +235,13 @@ Public Class InputJobsTests
                 form.Show()
                 Await Task.Delay(100)
                 Dim answer As String = Nothing
+                Dim prefilled As New List(Of String)
                 Dim lastMessage = ""
                 Dim opened = AnswerDialogs(
                     Sub(dialog)
                         Dim sitemapDialog = TryCast(dialog, SitemapInputDialog)
                         If sitemapDialog IsNot Nothing Then
+                            prefilled.Add(sitemapDialog.txtSitemapUrl.Text)
                             sitemapDialog.txtSitemapUrl.Text = "   "
                             Assert.False(sitemapDialog.btnOk.Enabled)
                             sitemapDialog.txtSitemapUrl.Text = answer
@@ -270,6 +272,8 @@ Public Class InputJobsTests
                 Assert.Equal("読込結果", opened(4))
                 Assert.Equal("サイトマップからURLを取得できませんでした。", form.bsiStatus.Caption)
                 Assert.Equal(2, form.txtUrls.Lines.Length)
+                ' Each opening offers the last sitemap asked for.
+                Assert.Equal({"", index, Path.Combine(_root, "none.xml")}, prefilled)
                 form.Close()
             End Function)
     End Sub
@@ -337,7 +341,9 @@ Public Class InputJobsTests
     End Sub
 
     <Fact>
-    Public Sub SettingsDialog_RefusesAnEmptyFolderClampsItsNumbersAndCancelKeepsTheOldValues()
+    Public Sub SettingsDialog_BrowsesForTheFolderRefusesAnEmptyOneBoundsItsNumbersAndCancelKeepsTheOldValues()
+        Dim picked = Path.Combine(_root, "picked")
+        Directory.CreateDirectory(picked)
         UserSettingsService.TrySave(New UserSettings With {.LastOutputFolder = _root, .WaitAfterLoadMs = 1000, .ColorTolerance = 8})
         RunOnUiThread(
             Async Function()
@@ -347,20 +353,30 @@ Public Class InputJobsTests
                 Dim seen As New List(Of String)
                 Dim opened = AnswerDialogs(
                     Sub(dialog)
-                        Dim settings = DirectCast(dialog, SettingsDialog)
-                        Assert.Equal(_root, settings.txtOutputFolder.Text)
-                        Assert.True(settings.btnOk.Enabled)
-                        settings.txtOutputFolder.Text = "   "
-                        Assert.False(settings.btnOk.Enabled)
-                        ' Typed numbers beyond the ranges are brought back into 0..15000 and 0..50.
-                        settings.spnWaitMs.Text = "20000"
-                        settings.spnTolerance.Text = "99"
-                        seen.Add($"{settings.WaitAfterLoadMs}/{settings.ColorTolerance}")
-                        ClickButton(dialog, "キャンセル")
+                        Dim settings = TryCast(dialog, SettingsDialog)
+                        If settings Is Nothing Then
+                            PickFolder(dialog, picked)
+                            Return
+                        End If
+                        ' Driven after this handler returns, so the folder browser it opens is answered by the same poll.
+                        settings.BeginInvoke(
+                            Sub()
+                                seen.Add(settings.txtOutputFolder.Text)
+                                AllControls(settings.txtOutputFolder).OfType(Of Button)().Single().PerformClick()
+                                seen.Add(settings.txtOutputFolder.Text)
+                                Assert.True(settings.btnOk.Enabled)
+                                settings.txtOutputFolder.Text = "   "
+                                Assert.False(settings.btnOk.Enabled)
+                                ' Typed numbers beyond the ranges are brought back to 15000 and 50.
+                                settings.spnWaitMs.Text = "20000"
+                                settings.spnTolerance.Text = "99"
+                                seen.Add($"{settings.WaitAfterLoadMs}/{settings.ColorTolerance}")
+                                ClickButton(settings, "キャンセル")
+                            End Sub)
                     End Sub)
                 ClickItem(form, "詳細設定")
-                Assert.Equal({"詳細設定"}, opened)
-                Assert.Equal({"15000/50"}, seen)
+                Assert.Equal({"詳細設定", "Browse For Folder"}, opened)
+                Assert.Equal({_root, picked, "15000/50"}, seen)
                 Assert.NotEqual("詳細設定を保存しました。", form.bsiStatus.Caption)
                 form.Close()
             End Function)
