@@ -18,9 +18,12 @@ Namespace Microsoft.Web.WebView2.Core
     End Class
 
     Public Class CoreWebView2Environment
-        ' WEBVIEW2_STUB_CHROMIUM may name another Chromium binary.
-        Private Shared ReadOnly ChromiumPath As String =
-            If(Environment.GetEnvironmentVariable("WEBVIEW2_STUB_CHROMIUM"), "/usr/bin/chromium")
+        ' WEBVIEW2_STUB_CHROMIUM may name another Chromium binary; read on each use, as WebView2 looks up the installed runtime on each call.
+        Private Shared ReadOnly Property ChromiumPath As String
+            Get
+                Return If(Environment.GetEnvironmentVariable("WEBVIEW2_STUB_CHROMIUM"), "/usr/bin/chromium")
+            End Get
+        End Property
 
         Friend Browser As Process
         Friend Connection As DevToolsConnection
