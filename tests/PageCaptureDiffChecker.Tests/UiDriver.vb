@@ -13,6 +13,9 @@ Public Module UiDriver
     ''' </summary>
     Private ReadOnly UiContext As SynchronizationContext = StartUiThread()
 
+    ''' <summary>The AnswerDialogs pollers of the running test; they end with it, so none answers a later test's windows.</summary>
+    Private ReadOnly AnswerPollers As New List(Of Timer)
+
     Private Function StartUiThread() As SynchronizationContext
         Dim ready As New ManualResetEventSlim()
         Dim context As SynchronizationContext = Nothing
@@ -40,6 +43,8 @@ Public Module UiDriver
                 Catch ex As Exception
                     failure = ex
                 Finally
+                    AnswerPollers.ForEach(Sub(poller) poller.Dispose())
+                    AnswerPollers.Clear()
                     For Each openForm In Application.OpenForms.Cast(Of Form)().ToList()
                         openForm.Dispose()
                     Next
@@ -114,6 +119,7 @@ Public Module UiDriver
                     End If
                 Next
             End Sub
+        AnswerPollers.Add(poll)
         poll.Start()
         Return answered
     End Function
