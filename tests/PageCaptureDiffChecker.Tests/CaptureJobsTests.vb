@@ -301,6 +301,26 @@ Public Class CaptureJobsTests
             End Function)
     End Sub
 
+    <Fact>
+    Public Sub Close_DuringACapture_AsksThenCancelsAndEndsChromium()
+        SaveSettings()
+
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenMainFormAsync()
+                form.txtUrls.Text = _server.BaseUrl & "/slow"
+                ClickItem(form, "撮影＆比較開始")
+                Await WaitUntil(Function() form.bsiStatus.Caption.StartsWith("撮影中 (1/1)"))
+                Dim captions = AnswerDialogs(Sub(box) If box.Text = "終了確認" Then ClickButton(box, "Yes") Else box.Close())
+                form.Close()
+                Await WaitUntil(Function() form.IsDisposed OrElse Not form.Visible, 10)
+                Await WaitUntil(Function() Not ProcessRunsUnder(_root), 15)
+                ' Nothing more is shown once the window has gone.
+                Await Task.Delay(1500)
+                Assert.Equal({"終了確認"}, captions)
+            End Function, 1)
+    End Sub
+
 #End Region
 
 #Region "6. Compare only, 7. Gallery"
