@@ -13,8 +13,8 @@ Public Module UiDriver
     ''' </summary>
     Private ReadOnly UiContext As SynchronizationContext = StartUiThread()
 
-    ''' <summary>The AnswerDialogs polls of the running test; stopped when its body ends so they cannot answer the next test's windows.</summary>
-    Private ReadOnly ActivePolls As New List(Of Timer)
+    ''' <summary>The AnswerDialogs pollers of the running test; they end with it, so none answers a later test's windows.</summary>
+    Private ReadOnly AnswerPollers As New List(Of Timer)
 
     Private Function StartUiThread() As SynchronizationContext
         Dim ready As New ManualResetEventSlim()
@@ -43,10 +43,8 @@ Public Module UiDriver
                 Catch ex As Exception
                     failure = ex
                 Finally
-                    For Each poll In ActivePolls
-                        poll.Dispose()
-                    Next
-                    ActivePolls.Clear()
+                    AnswerPollers.ForEach(Sub(poller) poller.Dispose())
+                    AnswerPollers.Clear()
                     For Each openForm In Application.OpenForms.Cast(Of Form)().ToList()
                         openForm.Dispose()
                     Next
@@ -121,8 +119,8 @@ Public Module UiDriver
                     End If
                 Next
             End Sub
+        AnswerPollers.Add(poll)
         poll.Start()
-        ActivePolls.Add(poll)
         Return answered
     End Function
 
