@@ -14,7 +14,7 @@ Public Class CaptureJobsTests
     Private ReadOnly _root As String = Path.Combine(Path.GetTempPath(), "pcdc_capture_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _output As String = Path.Combine(_root, "after")
     Private ReadOnly _baseline As String = Path.Combine(_root, "before")
-    Private ReadOnly _server As New PageServer()
+    Private ReadOnly _server As New TestWebServer()
     Private ReadOnly _dataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
 
     Public Sub New()
@@ -463,61 +463,5 @@ Public Class CaptureJobsTests
     End Sub
 
 #End Region
-
-    ''' <summary>
-    ''' Serves Pages(path) as HTML on 127.0.0.1; a path starting with "/slow" answers after 10 s;
-    ''' other paths get a 404 page.
-    ''' </summary>
-    Private NotInheritable Class PageServer
-        Implements IDisposable
-
-        Private ReadOnly _listener As New HttpListener()
-        Public ReadOnly Property Pages As New Concurrent.ConcurrentDictionary(Of String, String)()
-        Public ReadOnly Property BaseUrl As String
-
-        Public Sub New()
-            Dim probe = New TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            BaseUrl = $"http://127.0.0.1:{port}"
-            _listener.Prefixes.Add(BaseUrl & "/")
-            _listener.Start()
-            Task.Run(AddressOf AcceptLoopAsync)
-        End Sub
-
-        Private Async Function AcceptLoopAsync() As Task
-            While _listener.IsListening
-                Try
-                    Dim context = Await _listener.GetContextAsync()
-                    Dim answering = Task.Run(Function() AnswerAsync(context))
-                Catch
-                    Exit While
-                End Try
-            End While
-        End Function
-
-        Private Async Function AnswerAsync(context As HttpListenerContext) As Task
-            Try
-                Dim requested = context.Request.Url.AbsolutePath
-                If requested.StartsWith("/slow") Then Await Task.Delay(10000)
-                Dim html As String = Nothing
-                If Not Pages.TryGetValue(requested, html) Then
-                    context.Response.StatusCode = 404
-                    html = "<!DOCTYPE html><html><body><h1>404 Not Found</h1></body></html>"
-                End If
-                Dim body = Encoding.UTF8.GetBytes(html)
-                context.Response.ContentType = "text/html; charset=utf-8"
-                context.Response.ContentLength64 = body.Length
-                Await context.Response.OutputStream.WriteAsync(body, 0, body.Length)
-                context.Response.Close()
-            Catch
-            End Try
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _listener.Close()
-        End Sub
-    End Class
 
 End Class

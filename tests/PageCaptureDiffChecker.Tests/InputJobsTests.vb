@@ -27,48 +27,6 @@ Public Class InputJobsTests
 
 #Region "Helpers"
 
-    ''' <summary>A small web server on 127.0.0.1 answering the given paths (404 for the others).</summary>
-    Private NotInheritable Class LocalSite
-        Implements IDisposable
-
-        Private ReadOnly _listener As New HttpListener()
-        Public ReadOnly Pages As New Dictionary(Of String, String)(StringComparer.Ordinal)
-        Public ReadOnly BaseUrl As String
-
-        Public Sub New()
-            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            BaseUrl = $"http://127.0.0.1:{port}/"
-            _listener.Prefixes.Add(BaseUrl)
-            _listener.Start()
-            Task.Run(AddressOf Serve)
-        End Sub
-
-        Private Async Function Serve() As Task
-            While _listener.IsListening
-                Dim context As HttpListenerContext
-                Try
-                    context = Await _listener.GetContextAsync()
-                Catch
-                    Return
-                End Try
-                Dim body As String = Nothing
-                Dim found = Pages.TryGetValue(context.Request.Url.AbsolutePath, body)
-                context.Response.StatusCode = If(found, 200, 404)
-                Dim bytes = Encoding.UTF8.GetBytes(If(body, "not found"))
-                context.Response.ContentType = If(context.Request.Url.AbsolutePath.EndsWith(".xml"), "application/xml", "text/html; charset=utf-8")
-                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                context.Response.Close()
-            End While
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _listener.Close()
-        End Sub
-    End Class
-
     Private Shared Function UrlSet(ParamArray urls As String()) As String
         Return "<?xml version=""1.0"" encoding=""UTF-8""?><urlset xmlns=""http://www.sitemaps.org/schemas/sitemap/0.9"">" &
                String.Concat(urls.Select(Function(u) $"<url><loc>{u}</loc></url>")) & "</urlset>"
@@ -182,8 +140,8 @@ Public Class InputJobsTests
 
     <Fact>
     Public Sub Sitemap_FollowsAnIndexOverHttpAppendsNewUrlsAndReportsTheSkippedChild()
-        Using site As New LocalSite()
-            Dim page = Function(name As String) site.BaseUrl & name
+        Using site As New TestWebServer()
+            Dim page = Function(name As String) site.BaseUrl & "/" & name
             site.Pages("/index.xml") = SitemapIndex(page("child.xml"), page("missing.xml"))
             site.Pages("/child.xml") = UrlSet(page("p1.html"), page("p2.html"), page("p1.html"), "mailto:x@example.com")
             RunOnUiThread(
@@ -288,14 +246,14 @@ Public Class InputJobsTests
         Dim dataHome = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(_root, "data"))
         Try
-            Using site As New LocalSite()
+            Using site As New TestWebServer()
                 site.Pages("/page.html") = "<html><body style='margin:0;background:#def'><div style='height:1500px'>page</div></body></html>"
                 RunOnUiThread(
                     Async Function()
                         Dim form As New MainForm()
                         form.Show()
                         Await Task.Delay(100)
-                        form.txtUrls.Text = site.BaseUrl & "page.html"
+                        form.txtUrls.Text = site.BaseUrl & "/page.html"
                         form.chkTablet.Checked = False
                         form.chkSmartphone.Checked = False
                         Dim opened = AnswerDialogs(

@@ -4,14 +4,14 @@ Imports System.Net.Sockets
 Imports System.Text
 
 ''' <summary>
-''' Serves Pages(path) as HTML with status 200; a path starting with "/slow" answers only after
+''' Serves Pages(path) with status 200 (as XML for a .xml path, else HTML); a path starting with "/slow" answers only after
 ''' 10 s; any other path gets a 404 page.
 ''' </summary>
 Public NotInheritable Class TestWebServer
     Implements IDisposable
 
     Private ReadOnly _listener As New HttpListener()
-    Public ReadOnly Property Pages As New Dictionary(Of String, String)()
+    Public ReadOnly Property Pages As New Concurrent.ConcurrentDictionary(Of String, String)()
     Public ReadOnly Property BaseUrl As String
 
     Public Sub New()
@@ -46,7 +46,7 @@ Public NotInheritable Class TestWebServer
                 html = "<!DOCTYPE html><html><body><h1>404 Not Found</h1></body></html>"
             End If
             Dim body = Encoding.UTF8.GetBytes(html)
-            context.Response.ContentType = "text/html; charset=utf-8"
+            context.Response.ContentType = If(path.EndsWith(".xml"), "application/xml", "text/html; charset=utf-8")
             context.Response.ContentLength64 = body.Length
             Await context.Response.OutputStream.WriteAsync(body, 0, body.Length)
             context.Response.Close()
