@@ -1,0 +1,197 @@
+Imports System.Drawing.Imaging
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevExpress.XtraEditors.Controls
+
+''' <summary>
+''' The results grid (JOBS 8), its menu (JOBS 9), the preview (JOBS 11) and the diff detail dialog (JOBS 12), on rows
+''' that 差分比較のみ builds from an output folder and a baseline folder made here; then the grid's filter, find and
+''' sort rules.
+''' </summary>
+Public Class GridJobsTests
+    Implements IDisposable
+
+    Private ReadOnly _root As String = Path.Combine(Path.GetTempPath(), "pcdc_grid_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _out As String
+    Private ReadOnly _base As String
+    Private ReadOnly _explorerLog As String
+    Private ReadOnly _oldPath As String = Environment.GetEnvironmentVariable("PATH")
+
+    ' Rows in the order the grid sorts them (diff rate, largest first; rows without a rate last, in file order).
+    Private Shared ReadOnly SortedNames As String() = {"sp_major.png", "tb_minor.png", "pc_same.png", "pc_nobase.png", "tb_bad.png"}
+
+    Public Sub New()
+        _out = Directory.CreateDirectory(Path.Combine(_root, "out")).FullName
+        _base = Directory.CreateDirectory(Path.Combine(_root, "base")).FullName
+        ' identical
+        MakePng(Path.Combine(_base, "pc_same.png"), 400, 300, Color.SkyBlue)
+        File.Copy(Path.Combine(_base, "pc_same.png"), Path.Combine(_out, "pc_same.png"))
+        ' slightly different: 6x6 pixels of 300x400
+        MakePng(Path.Combine(_base, "tb_minor.png"), 300, 400, Color.Honeydew)
+        MakePng(Path.Combine(_out, "tb_minor.png"), 300, 400, Color.Honeydew, New Rectangle(100, 300, 6, 6))
+        ' very different, and taller
+        MakePng(Path.Combine(_base, "sp_major.png"), 200, 400, Color.White)
+        MakePng(Path.Combine(_out, "sp_major.png"), 200, 420, Color.Purple)
+        ' no baseline
+        MakePng(Path.Combine(_out, "pc_nobase.png"), 400, 300, Color.Lavender)
+        ' unreadable output image with a baseline: an error row
+        File.WriteAllText(Path.Combine(_out, "tb_bad.png"), "not an image")
+        MakePng(Path.Combine(_base, "tb_bad.png"), 300, 400, Color.White)
+
+        UserSettingsService.CustomSettingsFilePath = Path.Combine(_root, "profile", "settings.json")
+        UserSettingsService.TrySave(New UserSettings With {.LastOutputFolder = _out, .LastBaselineFolder = _base})
+
+        ' explorer.exe /select,<file> is run from PATH; this one records what it was handed.
+        Dim bin = Directory.CreateDirectory(Path.Combine(_root, "bin")).FullName
+        _explorerLog = Path.Combine(_root, "explorer.log")
+        Dim script = Path.Combine(bin, "explorer.exe")
+        File.WriteAllText(script, "#!/bin/sh" & vbLf & "printf '%s\n' ""$*"" >> '" & _explorerLog & "'" & vbLf)
+        Process.Start("chmod", "+x " & script).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & _oldPath)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("PATH", _oldPath)
+        UserSettingsService.CustomSettingsFilePath = String.Empty
+        Try
+            Directory.Delete(_root, True)
+        Catch
+        End Try
+    End Sub
+
+    Private Shared Sub MakePng(filePath As String, width As Integer, height As Integer, fill As Color, Optional mark As Rectangle = Nothing)
+        Using bmp As New Bitmap(width, height, PixelFormat.Format32bppArgb)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(fill)
+                g.FillRectangle(Brushes.DarkGreen, 20, 20, width - 40, 40)
+                If Not mark.IsEmpty Then g.FillRectangle(Brushes.Red, mark)
+            End Using
+            bmp.Save(filePath, ImageFormat.Png)
+        End Using
+    End Sub
+
+    ' ---- driving the window ----
+
+    ''' <summary>Opens the main window and presses 差分比較のみ; returns once the rows are built.</summary>
+    Private Shared Async Function OpenWithRows() As Task(Of MainForm)
+        Dim form As New MainForm()
+        form.Show()
+        Await WaitUntil(Function() form.bsiStatus.Caption = "準備完了" OrElse form.bsiStatus.Caption.StartsWith("準備完了"))
+        ClickItem(form, "差分比較のみ")
+        Await WaitUntil(Function() form.bsiStatus.Caption.StartsWith("差分チェック完了"))
+        Return form
+    End Function
+
+    Private Shared Function GridTable(form As MainForm) As DataGridView
+        Return AllControls(form.gridResults).OfType(Of DataGridView)().Single()
+    End Function
+
+    Private Shared Function FindBox(form As MainForm) As TextBox
+        Return AllControls(form.gridResults).OfType(Of TextBox)().Single()
+    End Function
+
+    Private Shared Function ShownNames(form As MainForm) As String()
+        Return Enumerable.Range(0, form.gvResults.RowCount).Select(Function(i) DirectCast(form.gvResults.GetRow(i), CaptureTask).FileName).ToArray()
+    End Function
+
+    Private Shared Function RowOf(form As MainForm, fileName As String) As Integer
+        Return Array.IndexOf(ShownNames(form), fileName)
+    End Function
+
+    ''' <summary>Clicks with the real pointer (xdotool) at a point of a control; button 1 left, 3 right.</summary>
+    Private Shared Async Function PointerClick(target As Control, at As Point, button As Integer, Optional count As Integer = 1) As Task
+        Dim p = target.PointToScreen(at)
+        Using proc = Process.Start(New ProcessStartInfo("xdotool", $"mousemove --sync {p.X} {p.Y} click --repeat {count} --delay 80 {button}") With {.UseShellExecute = False})
+            Await Task.Run(Sub() proc.WaitForExit())
+        End Using
+        Await Task.Delay(300)
+    End Function
+
+    Private Shared Function CellCenter(form As MainForm, row As Integer) As Point
+        Dim grid = GridTable(form)
+        Dim rect = grid.GetCellDisplayRectangle(3, row, False)
+        Return grid.PointToScreen(New Point(rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2))
+    End Function
+
+    ''' <summary>Right-clicks the grid row showing fileName; the grid menu opens.</summary>
+    Private Shared Async Function RightClickRow(form As MainForm, fileName As String) As Task
+        Dim grid = GridTable(form)
+        Await PointerClick(grid, grid.PointToClient(CellCenter(form, RowOf(form, fileName))), 3)
+        Await WaitUntil(Function() form.popupGridMenu.Menu.Visible, 10)
+    End Function
+
+    ''' <summary>Clicks the grid row showing fileName.</summary>
+    Private Shared Async Function ClickRow(form As MainForm, fileName As String, Optional count As Integer = 1) As Task
+        Dim grid = GridTable(form)
+        Await PointerClick(grid, grid.PointToClient(CellCenter(form, RowOf(form, fileName))), 1, count)
+    End Function
+
+    ''' <summary>The text of a message box (Mono's message box form keeps it in msgbox_text).</summary>
+    Private Shared Function MessageText(box As Form) As String
+        Dim field = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(field Is Nothing, String.Empty, CStr(field.GetValue(box)))
+    End Function
+
+    Private Shared Function MenuItem(menu As ContextMenuStrip, caption As String) As ToolStripItem
+        Return menu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = caption)
+    End Function
+
+    ' =====================================================================================
+    ' JOBS 8: results grid
+    ' =====================================================================================
+
+    <Fact>
+    Public Sub ResultsGrid_FiltersColoursAndPreviewsTheRows()
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Assert.Equal(SortedNames, ShownNames(form))
+                Assert.Equal({"すべて (5)", "差分あり (2)", "PC (2)", "タブレット (2)", "スマホ (1)", "エラー (1)"},
+                             form.tabFilter.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text))
+
+                ' rate column: 0.00% form or "-"; colours by severity
+                Dim grid = GridTable(form)
+                Dim styles As New Dictionary(Of Integer, Color)
+                AddHandler grid.CellFormatting, Sub(s, e) If e.ColumnIndex = 1 Then styles(e.RowIndex) = e.CellStyle.BackColor
+                Dim rates = Enumerable.Range(0, 5).Select(Function(i) CStr(grid.Rows(i).Cells(1).FormattedValue)).ToArray()
+                Assert.Equal({"92.38%", "0.03%", "0.00%", "-", "-"}, rates)
+                Assert.Equal(Color.FromArgb(254, 242, 242).ToArgb(), styles(0).ToArgb())
+                Assert.Equal(Color.FromArgb(255, 251, 235).ToArgb(), styles(1).ToArgb())
+                Assert.Equal(Color.FromArgb(240, 253, 250).ToArgb(), styles(2).ToArgb())
+                Assert.Equal(Color.FromArgb(254, 242, 242).ToArgb(), styles(4).ToArgb())
+
+                ' the first row's previews are shown after the run
+                Assert.NotNull(form.picBefore.Image)
+                Assert.NotNull(form.picAfter.Image)
+                Assert.NotNull(form.picDiff.Image)
+                Assert.Contains("sp_major.png", form.lblPreviewSummary.Text)
+                Assert.Contains("92.38% (要確認)", form.lblPreviewSummary.Text)
+
+                ' clicking a row shows its previews
+                Await ClickRow(form, "pc_same.png")
+                Await WaitUntil(Function() form.lblPreviewSummary.Text.Contains("pc_same.png"), 10)
+                Assert.Contains("0.00% (差分なし)", form.lblPreviewSummary.Text)
+                Assert.NotNull(form.picBefore.Image)
+                Assert.NotNull(form.picAfter.Image)
+                Assert.Null(form.picDiff.Image)
+
+                ' tabs and find box
+                form.tabFilter.SelectedTabPage = form.tpFilterDiff
+                Assert.Equal({"sp_major.png", "tb_minor.png"}, ShownNames(form))
+                form.tabFilter.SelectedTabPage = form.tpFilterError
+                Assert.Equal({"tb_bad.png"}, ShownNames(form))
+                form.tabFilter.SelectedTabPage = form.tpFilterAll
+                FindBox(form).Text = "tb_"
+                Assert.Equal({"tb_minor.png", "tb_bad.png"}, ShownNames(form))
+                FindBox(form).Text = ""
+
+                ' double-click opens the detail dialog of that row
+                Dim opened = AnswerDialogs(Sub(d) d.Close())
+                Await ClickRow(form, "tb_minor.png", 2)
+                Await WaitUntil(Function() opened.Count = 1, 10)
+                Assert.Equal("差分詳細・画像比較 - [タブレット] tb_minor.png", opened(0))
+                form.Close()
+            End Function)
+    End Sub
+
+End Class
