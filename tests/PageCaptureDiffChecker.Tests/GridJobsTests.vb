@@ -100,8 +100,10 @@ Public Class GridJobsTests
 
     ''' <summary>Clicks with the real pointer (xdotool) at a point of a control; button 1 left, 3 right.</summary>
     Private Shared Async Function PointerClick(target As Control, at As Point, button As Integer, Optional count As Integer = 1) As Task
+        ' clicks closer than the double-click time would count as one double-click
+        Await Task.Delay(600)
         Dim p = target.PointToScreen(at)
-        Using proc = Process.Start(New ProcessStartInfo("xdotool", $"mousemove --sync {p.X} {p.Y} click --repeat {count} --delay 80 {button}") With {.UseShellExecute = False})
+        Using proc = Process.Start(New ProcessStartInfo("xdotool", $"mousemove {p.X} {p.Y} sleep 0.1 click --repeat {count} --delay 80 {button}") With {.UseShellExecute = False})
             Await Task.Run(Sub() proc.WaitForExit())
         End Using
         Await Task.Delay(300)
@@ -190,6 +192,88 @@ Public Class GridJobsTests
                 Await ClickRow(form, "tb_minor.png", 2)
                 Await WaitUntil(Function() opened.Count = 1, 10)
                 Assert.Equal("差分詳細・画像比較 - [タブレット] tb_minor.png", opened(0))
+                form.Close()
+            End Function)
+    End Sub
+
+    ' =====================================================================================
+    ' JOBS 9: grid menu
+    ' =====================================================================================
+
+    <Fact>
+    Public Sub GridMenu_ActsOnTheRightClickedRow()
+        Dim savedAs = Path.Combine(_root, "saved.png")
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Dim boxTexts As New List(Of String)
+                Dim answered = AnswerDialogs(
+                    Sub(d)
+                        If d.Text = "画像を名前を付けて保存" Then
+                            ' the file dialog offers the diff image's name; answer it with another path
+                            Dim nameBox = AllControls(d).OfType(Of ComboBox)().Single(Function(c) c.Text = "tb_minor_diff.png")
+                            nameBox.Text = savedAs
+                            ClickButton(d, "Save")
+                            Return
+                        End If
+                        boxTexts.Add(MessageText(d))
+                        d.Close()
+                    End Sub)
+                Dim menu = form.popupGridMenu.Menu
+
+                Await RightClickRow(form, "tb_minor.png")
+                Assert.Equal("tb_minor.png", DirectCast(form.gvResults.GetFocusedRow(), CaptureTask).FileName)
+                ' a row built from a folder has no URL (its file name stands in): the URL items and recapture are off
+                Dim offItems = {"対象URLをブラウザで開く", "対象URLをクリップボードへコピー", "選択行のみ再撮影・再比較"}
+                For Each item As ToolStripItem In menu.Items
+                    If TypeOf item Is ToolStripSeparator Then Continue For
+                    Assert.True(item.Enabled = Not offItems.Contains(item.Text), item.Text)
+                Next
+
+                ' the three images are handed to the shell (Mono then fails on them: 「開けません」 names the target)
+                ClickMenuItem(menu, "更新後画像を外部ビューアで開く")
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "差分ハイライト画像を外部ビューアで開く")
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "更新前（基準）画像を外部ビューアで開く")
+                Await WaitUntil(Function() answered.Count = 3, 10)
+                Assert.Equal({"開けません", "開けません", "開けません"}, answered)
+                Assert.Contains("対象：" & Path.Combine(_out, "tb_minor.png"), boxTexts(0))
+                Assert.Contains("対象：" & Path.Combine(_out, "diff", "tb_minor_diff.png"), boxTexts(1))
+                Assert.Contains("対象：" & Path.Combine(_base, "tb_minor.png"), boxTexts(2))
+
+                ' explorer /select with the row's file
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "保存先フォルダをエクスプローラーで開く")
+                Await WaitUntil(Function() File.Exists(_explorerLog), 10)
+                Assert.Equal("/select," & Path.Combine(_out, "tb_minor.png"), File.ReadAllText(_explorerLog).Trim())
+
+                ' save as: the diff image is written where the dialog was answered
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "差分画像（なければ撮影画像）を名前を付けて保存...")
+                Await WaitUntil(Function() File.Exists(savedAs), 10)
+                Assert.Equal(File.ReadAllBytes(Path.Combine(_out, "diff", "tb_minor_diff.png")), File.ReadAllBytes(savedAs))
+
+                ' copy the file path
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "保存ファイルパスをクリップボードへコピー")
+                Assert.Equal("保存ファイルパスをコピーしました。", form.bsiStatus.Caption)
+                Assert.Equal(Path.Combine(_out, "tb_minor.png"), Clipboard.GetText())
+
+                ' the detail dialog of that row
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "差分詳細・画像比較を表示...")
+                Await WaitUntil(Function() answered.Count = 5, 10)
+                Assert.Equal("差分詳細・画像比較 - [タブレット] tb_minor.png", answered(4))
+
+                ' remove the row: counts follow
+                Await RightClickRow(form, "tb_minor.png")
+                ClickMenuItem(menu, "選択行を結果一覧から削除")
+                Assert.Equal({"sp_major.png", "pc_same.png", "pc_nobase.png", "tb_bad.png"}, ShownNames(form))
+                Assert.Equal("すべて (4)", form.tpFilterAll.Text)
+                Assert.Equal("差分あり (1)", form.tpFilterDiff.Text)
+                Assert.Equal("タブレット (1)", form.tpFilterTablet.Text)
+                Assert.Equal("対象: 4件", form.bsiKpiTotal.Caption)
                 form.Close()
             End Function)
     End Sub
