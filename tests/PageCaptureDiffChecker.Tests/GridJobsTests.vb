@@ -278,4 +278,192 @@ Public Class GridJobsTests
             End Function)
     End Sub
 
+    ' =====================================================================================
+    ' JOBS 11: preview
+    ' =====================================================================================
+
+    <Fact>
+    Public Sub Preview_ZoomToggleIsRememberedAndTheMenuActsOnTheRightClickedImage()
+        Dim savedAs = Path.Combine(_root, "preview.png")
+        Dim diffPath = Path.Combine(_out, "diff", "sp_major_diff.png")
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Dim boxTexts As New List(Of String)
+                Dim answered = AnswerDialogs(
+                    Sub(d)
+                        If d.Text = "画像を名前を付けて保存" Then
+                            AllControls(d).OfType(Of ComboBox)().Single(Function(c) c.Text = "sp_major_diff.png").Text = savedAs
+                            ClickButton(d, "Save")
+                            Return
+                        End If
+                        boxTexts.Add(MessageText(d))
+                        d.Close()
+                    End Sub)
+                Dim previews = {form.picBefore, form.picAfter, form.picDiff, form.picLargeDiff, form.picLargeAfter, form.picLargeBefore}
+
+                ' ribbon: fit -> actual size, saved at once
+                ClickItem(form, "全体フィット")
+                Assert.Equal("等倍スクロール", form.bbiToggleZoom.Caption)
+                Assert.All(previews, Sub(p) Assert.Equal(PictureSizeMode.Clip, p.Properties.SizeMode))
+                Assert.False(UserSettingsService.Load().IsPreviewFitMode)
+
+                ' ribbon: open the current / diff image of the selected row
+                ClickItem(form, "更新後を開く")
+                ClickItem(form, "差分画像を開く")
+                Await WaitUntil(Function() answered.Count = 2, 10)
+                Assert.Contains("対象：" & Path.Combine(_out, "sp_major.png"), boxTexts(0))
+                Assert.Contains("対象：" & diffPath, boxTexts(1))
+
+                ' Ctrl+wheel zooms the diff preview; its right-click menu resets the zoom
+                Dim menu = form.popupPreviewMenu.Menu
+                Dim center = New Point(form.picDiff.Width \ 2, form.picDiff.Height \ 2)
+                Dim p0 = form.picDiff.PointToScreen(center)
+                Await Task.Delay(600)
+                Using proc = Process.Start(New ProcessStartInfo("xdotool", $"mousemove {p0.X} {p0.Y} sleep 0.1 click 1 sleep 0.1 keydown ctrl click 4 keyup ctrl") With {.UseShellExecute = False})
+                    Await Task.Run(Sub() proc.WaitForExit())
+                End Using
+                Await WaitUntil(Function() form.picDiff.Properties.ZoomPercent > 100, 10)
+                Await PointerClick(form.picDiff, center, 3)
+                Await WaitUntil(Function() menu.Visible, 10)
+                Assert.False(MenuItem(menu, "対象URLをブラウザで開く").Enabled)
+                ClickMenuItem(menu, "ズームを100%にリセット")
+                Assert.Equal(100, form.picDiff.Properties.ZoomPercent)
+
+                ' copy the image (Mono's clipboard tells it holds an image but hands none back in-process)
+                Clipboard.SetText("before")
+                Assert.False(Clipboard.ContainsImage())
+                Await PointerClick(form.picDiff, center, 3)
+                ClickMenuItem(menu, "この画像をクリップボードへコピー")
+                Assert.Equal("プレビュー画像をコピーしました。", form.bsiStatus.Caption)
+                Assert.True(Clipboard.ContainsImage())
+
+                ' open externally, open folder, save as: all on the diff image
+                Await PointerClick(form.picDiff, center, 3)
+                ClickMenuItem(menu, "この画像を外部ビューアで開く")
+                Await WaitUntil(Function() answered.Count = 3, 10)
+                Assert.Contains("対象：" & diffPath, boxTexts(2))
+                Await PointerClick(form.picDiff, center, 3)
+                ClickMenuItem(menu, "画像の保存フォルダをエクスプローラーで開く")
+                Await WaitUntil(Function() File.Exists(_explorerLog), 10)
+                Assert.Equal("/select," & diffPath, File.ReadAllText(_explorerLog).Trim())
+                Await PointerClick(form.picDiff, center, 3)
+                ClickMenuItem(menu, "この画像を名前を付けて保存...")
+                Await WaitUntil(Function() File.Exists(savedAs), 10)
+                Assert.Equal(File.ReadAllBytes(diffPath), File.ReadAllBytes(savedAs))
+
+                ' the menu's toggle goes back to fit
+                Await PointerClick(form.picDiff, center, 3)
+                ClickMenuItem(menu, "表示切替：全体フィット / 等倍スクロール")
+                Assert.Equal("全体フィット", form.bbiToggleZoom.Caption)
+                Assert.All(previews, Sub(p) Assert.Equal(PictureSizeMode.Zoom, p.Properties.SizeMode))
+                Assert.True(UserSettingsService.Load().IsPreviewFitMode)
+
+                ' remembered at the next start
+                ClickItem(form, "全体フィット")
+                form.Close()
+                Dim again As New MainForm()
+                again.Show()
+                Assert.Equal("等倍スクロール", again.bbiToggleZoom.Caption)
+                Assert.Equal(PictureSizeMode.Clip, again.picAfter.Properties.SizeMode)
+                again.Close()
+            End Function)
+    End Sub
+
+    ''' <summary>
+    ''' Closes the detail dialog with its 閉じる button and lets its modal loop end before going on (the test body runs
+    ''' inside that loop while the dialog is open).
+    ''' </summary>
+    Private Shared Async Function CloseDetail(detail As DiffDetailDialog) As Task
+        ClickButton(detail, "閉じる")
+        Await WaitUntil(Function() detail.IsDisposed OrElse Not detail.Visible, 10)
+        Await Task.Delay(100)
+    End Function
+
+    ' =====================================================================================
+    ' JOBS 12: diff detail dialog
+    ' =====================================================================================
+
+    <Fact>
+    Public Sub DiffDetailDialog_ShowsTheRowAndOpensItsFiles()
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Dim detail As DiffDetailDialog = Nothing
+                Dim boxTexts As New List(Of String)
+                Dim answered = AnswerDialogs(
+                    Sub(d)
+                        If TypeOf d Is DiffDetailDialog Then
+                            detail = DirectCast(d, DiffDetailDialog)
+                        Else
+                            boxTexts.Add(MessageText(d))
+                            d.Close()
+                        End If
+                    End Sub)
+
+                Try
+                Await ClickRow(form, "sp_major.png", 2)
+                Await WaitUntil(Function() detail IsNot Nothing, 10)
+                Dim row = DirectCast(form.gvResults.GetFocusedRow(), CaptureTask)
+                Assert.Equal("sp_major.png", detail.lblTitleUrl.Text)
+                Assert.Equal($"画面幅：スマホ (390px)  |  状態：完了  |  撮影日時：{File.GetLastWriteTime(Path.Combine(_out, "sp_major.png")):yyyy/MM/dd HH:mm:ss}", detail.lblMetaLine.Text)
+                Assert.Equal("要確認 (92.38%)", detail.lblBadge.Text)
+                Assert.Equal($"{row.DiffPixelCount:N0} px", detail.lblDiffPixelsValue.Text)
+                Assert.Equal("200 x 420 px 【ページサイズ変化あり】", detail.lblSizeValue.Text)
+                Assert.Equal(Path.Combine(_out, "sp_major.png"), detail.lblAfterPathValue.Text)
+                Assert.Equal(Path.Combine(_base, "sp_major.png"), detail.lblBeforePathValue.Text)
+                Assert.False(detail.lblErrorValue.Visible)
+                Assert.Equal(New Size(200, 400), detail.picBefore.Image.Size)
+                Assert.Equal(New Size(200, 420), detail.picAfter.Image.Size)
+                Assert.NotNull(detail.picDiff.Image)
+                detail.tabPreview.SelectedTabPage = detail.tpLargeDiff
+                Assert.Same(detail.picDiff.Image, detail.picLargeDiff.Image)
+                Assert.Same(detail.picAfter.Image, detail.picLargeAfter.Image)
+                Assert.Same(detail.picBefore.Image, detail.picLargeBefore.Image)
+
+                ' zoom toggle
+                ClickButton(detail, "表示：全体フィット")
+                Assert.Equal("表示：等倍スクロール", detail.btnToggleZoom.Text)
+                Assert.Equal(PictureSizeMode.Clip, detail.picLargeDiff.Properties.SizeMode)
+
+                ' the files go to the shell; the folder to explorer /select; a folder row has no URL to open
+                Assert.False(detail.btnOpenUrl.Enabled)
+                ClickButton(detail, "差分を開く")
+                ClickButton(detail, "更新後を開く")
+                ClickButton(detail, "更新前を開く")
+                Await WaitUntil(Function() boxTexts.Count = 3, 10)
+                Assert.Contains("対象：" & Path.Combine(_out, "diff", "sp_major_diff.png"), boxTexts(0))
+                Assert.Contains("対象：" & Path.Combine(_out, "sp_major.png"), boxTexts(1))
+                Assert.Contains("対象：" & Path.Combine(_base, "sp_major.png"), boxTexts(2))
+                ClickButton(detail, "フォルダを開く")
+                Await WaitUntil(Function() File.Exists(_explorerLog), 10)
+                Assert.Equal("/select," & Path.Combine(_out, "sp_major.png"), File.ReadAllText(_explorerLog).Trim())
+                Await CloseDetail(detail)
+
+                ' an error row shows its error; a row without baseline says so
+                detail = Nothing
+                Await ClickRow(form, "tb_bad.png", 2)
+                Await WaitUntil(Function() detail IsNot Nothing, 10)
+                Assert.Equal("エラー (-)", detail.lblBadge.Text)
+                Assert.True(detail.lblErrorValue.Visible)
+                Assert.Contains("tb_bad.png", detail.lblErrorValue.Text)
+                Assert.Null(detail.picAfter.Image)
+                Assert.False(detail.btnOpenDiff.Enabled)
+                Await CloseDetail(detail)
+                detail = Nothing
+                Await ClickRow(form, "pc_nobase.png", 2)
+                Await WaitUntil(Function() detail IsNot Nothing, 10)
+                Assert.Equal("比較元なし", detail.lblBadge.Text)
+                Assert.Equal("（未指定・基準なし）", detail.lblBeforePathValue.Text)
+                Assert.Equal("-", detail.lblDiffPixelsValue.Text)
+                Assert.False(detail.btnOpenBefore.Enabled)
+                Await CloseDetail(detail)
+                Finally
+                    ' a failed check must not leave the test inside the dialog's modal loop
+                    If detail IsNot Nothing AndAlso Not detail.IsDisposed AndAlso detail.Visible Then detail.Close()
+                End Try
+                form.Close()
+            End Function)
+    End Sub
+
 End Class
