@@ -466,4 +466,83 @@ Public Class GridJobsTests
             End Function)
     End Sub
 
+    ' =====================================================================================
+    ' Rules of the grid: filter tabs, find box, sort by diff rate
+    ' =====================================================================================
+
+    <Fact>
+    Public Sub FilterTabsAndFindBox_ShowJustTheRowsTheyName()
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Dim rules As New Dictionary(Of TabPage, Func(Of CaptureTask, Boolean)) From {
+                    {form.tpFilterAll, Function(t) True},
+                    {form.tpFilterDiff, Function(t) t.HasBaseline AndAlso t.DiffPixelCount > 0},
+                    {form.tpFilterPc, Function(t) t.DeviceCode = "pc"},
+                    {form.tpFilterTablet, Function(t) t.DeviceCode = "tb"},
+                    {form.tpFilterSmartphone, Function(t) t.DeviceCode = "sp"},
+                    {form.tpFilterError, Function(t) t.Status = CaptureTaskStatus.Failed}}
+                Dim all = ShownNames(form).Select(Function(n) DirectCast(form.gvResults.GetRow(RowOf(form, n)), CaptureTask)).ToList()
+                ' each tab shows the rows its rule picks, as many as its caption counts
+                For Each page In rules.Keys
+                    form.tabFilter.SelectedTabPage = DirectCast(page, DevExpress.XtraTab.XtraTabPage)
+                    Dim expected = all.Where(rules(page)).Select(Function(t) t.FileName).ToArray()
+                    Assert.Equal(expected, ShownNames(form))
+                    Assert.EndsWith($"({expected.Length})", page.Text)
+                Next
+
+                ' the find box works inside the chosen tab, on the shown texts, ignoring case
+                form.tabFilter.SelectedTabPage = form.tpFilterPc
+                FindBox(form).Text = "NOBASE"
+                Assert.Equal({"pc_nobase.png"}, ShownNames(form))
+                FindBox(form).Text = "sp_"
+                Assert.Empty(ShownNames(form))
+                form.tabFilter.SelectedTabPage = form.tpFilterAll
+                Assert.Equal({"sp_major.png"}, ShownNames(form))
+                FindBox(form).Text = "要確認"
+                Assert.Equal({"sp_major.png"}, ShownNames(form))
+                FindBox(form).Text = "0.03%"
+                Assert.Equal({"tb_minor.png"}, ShownNames(form))
+                Assert.Contains("tb_minor.png", form.lblPreviewSummary.Text)
+
+                ' nothing found: no row, the previews are cleared
+                FindBox(form).Text = "no such page"
+                Assert.Empty(ShownNames(form))
+                Assert.Null(form.picAfter.Image)
+                Assert.StartsWith("プレビュー：", form.lblPreviewSummary.Text)
+                Assert.False(IsItemEnabled(form, "更新後を開く"))
+
+                ' cleared: every row again
+                FindBox(form).Text = ""
+                Assert.Equal(SortedNames, ShownNames(form))
+                form.Close()
+            End Function)
+    End Sub
+
+    <Fact>
+    Public Sub SortByDiffRate_LargestFirstTiesInFileOrderAndRedoneByEachCompare()
+        ' a second unchanged page: a tie at 0.00% with pc_same
+        File.Copy(Path.Combine(_base, "pc_same.png"), Path.Combine(_base, "sp_same.png"))
+        File.Copy(Path.Combine(_base, "pc_same.png"), Path.Combine(_out, "sp_same.png"))
+        RunOnUiThread(
+            Async Function()
+                Dim form = Await OpenWithRows()
+                Assert.Equal({"sp_major.png", "tb_minor.png", "pc_same.png", "sp_same.png", "pc_nobase.png", "tb_bad.png"}, ShownNames(form))
+                Assert.Equal(0, form.gvResults.FocusedRowHandle)
+
+                ' pc_same changes a lot; the next compare puts it first, on the diff tab too, and shows it
+                form.tabFilter.SelectedTabPage = form.tpFilterDiff
+                MakePng(Path.Combine(_out, "pc_same.png"), 800, 600, Color.Black)
+                ClickItem(form, "差分比較のみ")
+                Await WaitUntil(Function() Not form.bsiStatus.Caption.StartsWith("差分チェック完了"), 10)
+                Await WaitUntil(Function() form.bsiStatus.Caption.StartsWith("差分チェック完了"))
+                Assert.Equal({"pc_same.png", "sp_major.png", "tb_minor.png"}, ShownNames(form))
+                Assert.Equal("差分あり (3)", form.tpFilterDiff.Text)
+                Assert.Equal(0, form.gvResults.FocusedRowHandle)
+                Assert.Contains("pc_same.png", form.lblPreviewSummary.Text)
+                Assert.NotNull(form.picDiff.Image)
+                form.Close()
+            End Function)
+    End Sub
+
 End Class
