@@ -109,16 +109,9 @@ Public Module UiDriver
     Public Function AnswerDialogs(handler As Action(Of Form)) As List(Of String)
         Dim answered As New List(Of String)
         Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
-        ' The windows open now belong to the calling test; once they are all gone the test is over and the poll
-        ' stops, so it cannot answer the next test's windows.
-        Dim testWindows = seen.ToList()
         Dim poll As New Timer() With {.Interval = 100}
         AddHandler poll.Tick,
             Sub()
-                If testWindows.Count > 0 AndAlso testWindows.All(Function(w) w.IsDisposed) Then
-                    poll.Dispose()
-                    Return
-                End If
                 For Each openForm In Application.OpenForms.Cast(Of Form)().ToList()
                     If openForm.Modal AndAlso openForm.Visible AndAlso seen.Add(openForm) Then
                         answered.Add(openForm.Text)
