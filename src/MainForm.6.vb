@@ -38,7 +38,7 @@ Partial Public Class MainForm
         ' 新しい CancellationTokenSource を作成
         _cts = New Threading.CancellationTokenSource()
         ' Passing the token to Task.Run only stops the work if it is cancelled before it starts.
-        ' CreateGallery does not receive the token, so it cannot be cancelled once it is running.
+        ' GenerateGalleryHtml does not receive the token, so it cannot be cancelled once it is running.
         Dim token As Threading.CancellationToken = _cts.Token
 
         ' キャプチャ結果 HTML 生成
