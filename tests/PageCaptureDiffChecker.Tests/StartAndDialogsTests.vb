@@ -21,17 +21,24 @@ Public Class StartAndDialogsTests
 
     <Fact>
     Public Sub Start_ShowsTheMainWindowReadyAndWritesSettingsAtClose()
-        UserSettingsService.TrySave(New UserSettings With {.LastBaselineFolder = "/tmp/base-folder", .CaptureTablet = False, .ColorTolerance = 12})
+        UserSettingsService.TrySave(New UserSettings With {.LastBaselineFolder = "/tmp/base-folder", .CaptureTablet = False, .ColorTolerance = 12,
+                                                          .HasWindowBounds = True, .WindowLeft = 40, .WindowTop = 30, .WindowWidth = 1200, .WindowHeight = 800,
+                                                          .MainSplitterPosition = 250, .RightSplitterPosition = 300})
         RunOnUiThread(
             Async Function()
                 Dim form As New MainForm()
                 form.Show()
                 Await WaitUntil(Function() form.bsiStatus.Caption = "準備完了")
                 Assert.Equal("/tmp/base-folder", form.txtBaselineFolder.Text)
+                Assert.Equal(New Rectangle(40, 30, 1200, 800), form.Bounds)
+                Assert.Equal(250, form.splitMain.SplitterPosition)
+                Assert.Equal(300, form.splitRight.SplitterPosition)
                 Assert.False(form.chkTablet.Checked)
                 Assert.Equal("1. 対象URL一覧（0件）", form.grpUrlInput.Text)
                 Assert.Equal(Of String)({"撮影・比較", "読込・出力", "プレビュー", "設定", "ヘルプ"}, form.rpHome.Groups.Select(Function(g) g.Text))
                 form.chkSmartphone.Checked = False
+                form.Bounds = New Rectangle(60, 50, 1100, 760)
+                form.splitMain.SplitterPosition = 240
                 form.Close()
             End Function)
 
@@ -39,6 +46,8 @@ Public Class StartAndDialogsTests
         Assert.False(saved.CaptureSmartphone)
         Assert.Equal(12, saved.ColorTolerance)
         Assert.Equal("/tmp/base-folder", saved.LastBaselineFolder)
+        Assert.Equal({60, 50, 1100, 760}, {saved.WindowLeft, saved.WindowTop, saved.WindowWidth, saved.WindowHeight})
+        Assert.Equal(240, saved.MainSplitterPosition)
     End Sub
 
     <Fact>
