@@ -128,12 +128,6 @@ Public Class GridJobsTests
         Await PointerClick(grid, grid.PointToClient(CellCenter(form, RowOf(form, fileName))), 1, count)
     End Function
 
-    ''' <summary>The text of a message box (Mono's message box form keeps it in msgbox_text).</summary>
-    Private Shared Function MessageText(box As Form) As String
-        Dim field = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return If(field Is Nothing, String.Empty, CStr(field.GetValue(box)))
-    End Function
-
     Private Shared Function MenuItem(menu As ContextMenuStrip, caption As String) As ToolStripItem
         Return menu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = caption)
     End Function

@@ -37,12 +37,6 @@ Public Class InputJobsTests
                String.Concat(children.Select(Function(u) $"<sitemap><loc>{u}</loc></sitemap>")) & "</sitemapindex>"
     End Function
 
-    ''' <summary>The text a message box shows (Mono's message box draws it itself and keeps it in a field).</summary>
-    Private Shared Function MessageText(box As Form) As String
-        Dim field = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return If(field?.GetValue(box)?.ToString(), box.Text)
-    End Function
-
     ''' <summary>Right-clicks the URL list: opens its context menu over the editor.</summary>
     Private Shared Function OpenUrlMenu(form As MainForm) As ContextMenuStrip
         Dim menu = form.txtUrls.ContextMenuStrip

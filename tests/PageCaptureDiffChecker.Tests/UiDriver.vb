@@ -131,6 +131,12 @@ Public Module UiDriver
         button.PerformClick()
     End Sub
 
+    ''' <summary>The text a message box shows (Mono's message box draws it itself and keeps it in a field).</summary>
+    Public Function MessageText(box As Form) As String
+        Dim field = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return If(field?.GetValue(box)?.ToString(), box.Text)
+    End Function
+
     Public Iterator Function AllControls(root As Control) As IEnumerable(Of Control)
         For Each child As Control In root.Controls
             Yield child

@@ -63,11 +63,9 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Class FocusedRowChangedEventArgs
         Inherits EventArgs
 
-        Public ReadOnly Property PrevFocusedRowHandle As Integer
         Public ReadOnly Property FocusedRowHandle As Integer
 
-        Public Sub New(prevFocusedRowHandle As Integer, focusedRowHandle As Integer)
-            Me.PrevFocusedRowHandle = prevFocusedRowHandle
+        Public Sub New(focusedRowHandle As Integer)
             Me.FocusedRowHandle = focusedRowHandle
         End Sub
     End Class

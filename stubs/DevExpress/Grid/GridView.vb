@@ -192,7 +192,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
             _focused = newHandle
             If GridControl IsNot Nothing Then GridControl.ShowRows(rows.Count, newHandle)
             If newHandle <> prevHandle OrElse GetRow(newHandle) IsNot prevRow Then
-                RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prevHandle, newHandle))
+                RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(newHandle))
             End If
         End Sub
 
@@ -224,10 +224,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Private Sub SetFocused(handle As Integer, moveGridFocus As Boolean)
             If handle = _focused Then Return
-            Dim prev = _focused
             _focused = handle
             If moveGridFocus AndAlso GridControl IsNot Nothing Then GridControl.ShowFocus(handle)
-            RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prev, handle))
+            RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(handle))
         End Sub
 
         Friend Sub OnUserFocus(rowIndex As Integer)

@@ -180,13 +180,11 @@ Namespace DevExpress.XtraBars
     Public Class HighlightedLinkChangedEventArgs
         Inherits EventArgs
 
-        Friend Sub New(link As BarItemLink, prevLink As BarItemLink)
+        Friend Sub New(link As BarItemLink)
             Me.Link = link
-            Me.PrevLink = prevLink
         End Sub
 
         Public ReadOnly Property Link As BarItemLink
-        Public ReadOnly Property PrevLink As BarItemLink
     End Class
 
     ''' <summary>Reports which item link the mouse is over (Nothing when it is over none).</summary>
@@ -199,9 +197,8 @@ Namespace DevExpress.XtraBars
 
         Friend Sub SetHighlightedLink(link As BarItemLink)
             If link Is _highlighted Then Return
-            Dim prev = _highlighted
             _highlighted = link
-            RaiseEvent HighlightedLinkChanged(Me, New HighlightedLinkChangedEventArgs(link, prev))
+            RaiseEvent HighlightedLinkChanged(Me, New HighlightedLinkChangedEventArgs(link))
         End Sub
     End Class
 

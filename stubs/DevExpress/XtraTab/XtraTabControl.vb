@@ -8,12 +8,10 @@ Namespace DevExpress.XtraTab
     Public Class TabPageChangedEventArgs
         Inherits EventArgs
 
-        Friend Sub New(prevPage As XtraTabPage, page As XtraTabPage)
-            Me.PrevPage = prevPage
+        Friend Sub New(page As XtraTabPage)
             Me.Page = page
         End Sub
 
-        Public ReadOnly Property PrevPage As XtraTabPage
         Public ReadOnly Property Page As XtraTabPage
     End Class
 
@@ -57,9 +55,8 @@ Namespace DevExpress.XtraTab
         Private Sub NotifySelection()
             Dim page = SelectedTabPage
             If page Is _current Then Return
-            Dim prev = _current
             _current = page
-            RaiseEvent SelectedPageChanged(Me, New TabPageChangedEventArgs(prev, page))
+            RaiseEvent SelectedPageChanged(Me, New TabPageChangedEventArgs(page))
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
