@@ -497,7 +497,7 @@ Namespace Services
             sb.AppendLine("      document.getElementById('lightboxClose').addEventListener('click', closeLb);")
             ' Only a click on the dark backdrop closes the lightbox; a click on the image or bar
             ' does not.
-            sb.AppendLine("      lb.addEventListener('click', function(e){ if(e.target === lb){ closeLb(); } });")
+            sb.AppendLine("      lb.addEventListener('click', function(e){ if(e.target === lb || e.target === lbImg.parentNode){ closeLb(); } });")
             ' Escape closes the lightbox whether or not it is open; closing twice does nothing
             ' more.
             sb.AppendLine("      document.addEventListener('keydown', function(e){ if(e.key === 'Escape'){ closeLb(); } });")

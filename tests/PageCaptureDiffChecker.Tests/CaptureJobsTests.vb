@@ -3,6 +3,8 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text
 Imports System.Windows.Forms
+Imports Microsoft.Web.WebView2.Core
+Imports Microsoft.Web.WebView2.WinForms
 
 ''' <summary>
 ''' JOBS 4 (capture and compare), 5 (cancel), 6 (compare only), 7 (gallery) and 10 (recapture of a row),
@@ -400,6 +402,22 @@ Public Class CaptureJobsTests
                 For Each name In {"pc_top.png", "tb_top.png", "sp_top.png", "baseline_ref/tb_top.png", "diff/tb_top_diff.png"}
                     Assert.Contains(name, html)
                 Next
+
+                ' In a browser: a shot opens the enlarged preview; a click on the dark area beside it closes it.
+                Using view = New WebView2()
+                    Await view.EnsureCoreWebView2Async(Await CoreWebView2Environment.CreateAsync(Nothing, Path.Combine(_root, "browser"), Nothing))
+                    Dim core = view.CoreWebView2
+                    Dim loaded = New TaskCompletionSource(Of Boolean)()
+                    AddHandler core.NavigationCompleted, Sub(sender, e) loaded.TrySetResult(e.IsSuccess)
+                    core.Navigate(New Uri(Path.Combine(_output, "gallery.html")).AbsoluteUri)
+                    Assert.True(Await loaded.Task)
+                    Const IsOpen = "document.getElementById('lightbox').classList.contains('open')"
+                    Assert.Equal("true", Await core.ExecuteScriptAsync("document.querySelector('.shot-img').click(); " & IsOpen))
+                    For Each eventType In {"mousePressed", "mouseReleased"}
+                        Await core.CallDevToolsProtocolMethodAsync("Input.dispatchMouseEvent", $"{{""type"":""{eventType}"",""x"":5,""y"":300,""button"":""left"",""clickCount"":1}}")
+                    Next
+                    Assert.Equal("false", Await core.ExecuteScriptAsync(IsOpen))
+                End Using
                 form.Close()
             End Function)
     End Sub
