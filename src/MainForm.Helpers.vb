@@ -229,7 +229,7 @@ Partial Public Class MainForm
         If chkSmartphone.Checked Then devices.Add(DevicePreset.CreateSmartphonePreset())
 
         ' Only index 1 means JPEG; every other value falls back to PNG.
-        Dim format As ImageOutputFormat = If(_outputFormatIndex = 1, ImageOutputFormat.Jpg, ImageOutputFormat.PNG)
+        Dim format As ImageOutputFormat = If(_outputFormatIndex = 1, ImageOutputFormat.Jpg, ImageOutputFormat.Png)
         ' JPEG quality, page timeout and zero-diff saving are fixed here and cannot be set from
         ' the UI.
         Return New CaptureOptions() With {

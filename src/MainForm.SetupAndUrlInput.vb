@@ -164,7 +164,7 @@ Partial Public Class MainForm
 
         ' 左ペインの最小・最大幅を論理ピクセルに基づいて設定
         Me.splitMain.Panel1.MinSize = LeftPaneMinLogicalWidth
-        Dim scaledLeftMaxW As Integer = CInt(Math.Ceiling(260.0F * scale))
+        Dim scaledLeftMaxW As Integer = CInt(Math.Ceiling(LeftPaneMaxLogicalWidth * scale))
         ' A height of 0 in MaximumSize means the panel height is not limited.
         Me.splitMain.Panel1.MaximumSize = New Size(scaledLeftMaxW, 0)
 
@@ -189,8 +189,8 @@ Partial Public Class MainForm
         Dim scale As Single = GetDpiScale()
         ' Limits scale with DPI. At 144 DPI (scale 1.5) the range is 345 to 390 px, and at 96 DPI
         ' it is 230 to 260 px.
-        Dim minPos As Integer = CInt(Math.Ceiling(230.0F * scale))
-        Dim maxPos As Integer = CInt(Math.Ceiling(260.0F * scale))
+        Dim minPos As Integer = CInt(Math.Ceiling(LeftPaneMinLogicalWidth * scale))
+        Dim maxPos As Integer = CInt(Math.Ceiling(LeftPaneMaxLogicalWidth * scale))
 
         Dim clampedPos As Integer = Math.Max(minPos, Math.Min(Me.splitMain.SplitterPosition, maxPos))
         If Me.splitMain.SplitterPosition <> clampedPos Then
@@ -262,7 +262,7 @@ Partial Public Class MainForm
     Private Sub ApplySavedSplitterPositions()
         Dim scale As Single = GetDpiScale()
         If _loadedSettings Is Nothing Then
-            Me.splitMain.SplitterPosition = CInt(Math.Round(245.0F * scale))
+            Me.splitMain.SplitterPosition = CInt(Math.Round(LeftPaneDefaultLogicalWidth * scale))
             Return
         End If
 
@@ -275,9 +275,9 @@ Partial Public Class MainForm
 
         ' With no saved position, it falls back to 245 logical px, the same default used when no
         ' settings exist.
-        Dim savedMainSplitter = If(_loadedSettings.MainSplitterPosition > 0, CInt(Math.Round(_loadedSettings.MainSplitterPosition * dpiRatio)), CInt(Math.Round(245.0F * GetDpiScale())))
-        Dim minPos As Integer = CInt(Math.Ceiling(230.0F * scale))
-        Dim maxPos As Integer = CInt(Math.Ceiling(260.0F * scale))
+        Dim savedMainSplitter = If(_loadedSettings.MainSplitterPosition > 0, CInt(Math.Round(_loadedSettings.MainSplitterPosition * dpiRatio)), CInt(Math.Round(LeftPaneDefaultLogicalWidth * GetDpiScale())))
+        Dim minPos As Integer = CInt(Math.Ceiling(LeftPaneMinLogicalWidth * scale))
+        Dim maxPos As Integer = CInt(Math.Ceiling(LeftPaneMaxLogicalWidth * scale))
         ' The same 230 to 260 logical px range as ClampLeftSplitterPosition, applied directly so a
         ' stale saved value cannot restore out of range.
         Me.splitMain.SplitterPosition = Math.Max(minPos, Math.Min(savedMainSplitter, maxPos))
