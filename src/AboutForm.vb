@@ -14,7 +14,7 @@ Public Class AboutForm
         InitializeComponent()
         AppIconHelper.ApplyAppIcon(Me)
 
-        ' バージョン表示（assemblyinfo.vb の AssemblyVersion から自動取得）
+        ' バージョン表示（PageCaptureDiffChecker.vbproj の Version から自動取得）
         Dim asmVer As Version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
         If asmVer IsNot Nothing Then
             ' Revision is omitted.

@@ -54,7 +54,7 @@ Public Class UserSettings
     ''' <summary>取得種別: スマートフォンを含めるかどうか</summary>
     Public Property CaptureSmartphone As Boolean = True
 
-    ''' <summary>出力形式のインデックス（0=PNG / 1=Excel PNG貼付済み / 2=PNG + 差分オーバーレイ）</summary>
+    ''' <summary>出力形式のインデックス（0=PNG / 1=JPG）</summary>
     Public Property OutputFormatIndex As Integer = 0
 
     ''' <summary>読み込み完了後の待機時間（ミリ秒）</summary>

@@ -10,7 +10,7 @@ Imports Microsoft.Web.WebView2.WinForms
 Namespace Services
 ''' <summary>
 ''' WebView2 を用いてデバイスプリセットに応じたページ撮影を実行するサービス。
-''' 直近フェーズの実装方針:
+''' 実装方針:
 '''   - レスポンシブ scrollHeight の暴走を抑えるため CDP によるビューポート制約を採用する
 '''   - 設定時間待機に加えて document.readyState / fonts.ready を確認する
 '''   - full-page の場合は遅延ロード要素が埋まる程度のスクロールを行ってから撮影する

@@ -11,8 +11,6 @@ Namespace Services
 
 ''' <summary>
 ''' エラーメッセージの定型化ヘルパー（窓口対応）
-''' 送信先：窓口（エンドユーザー）
-''' トーン：やわらかい
 ''' </summary>
 Public NotInheritable Class ErrorMessageHelper
 

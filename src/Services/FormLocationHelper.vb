@@ -15,7 +15,7 @@ Namespace Services
         ''' <summary>有效的保存 DPI 上限（1000% 缩放）。</summary>
         Private Const MaxValidDpi As Integer = 960
 
-        ''' <summary>保存到 user.ini 的坐标合理范围上限（逻辑像素 96dpi）。</summary>
+        ''' <summary>保存到 settings.json 的坐标合理范围上限（逻辑像素 96dpi）。</summary>
         Private Const MaxSavedCoordinate As Integer = 100000
 
         Private Sub New()
@@ -54,8 +54,8 @@ Namespace Services
         End Function
 
         ''' <summary>
-        ''' 加载 user.ini 后立即校验并钳位坐标字段到合理范围。
-        ''' 非法值（负数、SavedDpi=0、Left 超大偏移等）在写入下一版 user.ini 前被修复，
+        ''' 加载 settings.json 后立即校验并钳位坐标字段到合理范围。
+        ''' 非法值（负数、SavedDpi=0、Left 超大偏移等）在写入下一版 settings.json 前被修复，
         ''' 防止保存时 DwmGetWindowAttribute 因极端尺寸抛出异常。
         ''' </summary>
         Public Shared Sub SanitizeLoadedSettings(settings As Models.UserSettings)
