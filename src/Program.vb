@@ -5,7 +5,6 @@ Imports DevExpress.LookAndFeel
 Imports DevExpress.Skins
 Imports DevExpress.XtraEditors
 Imports System.Threading
-Imports PageCaptureDiffChecker.Utilities
 Imports Microsoft.Web.WebView2.Core
 
 Public NotInheritable Class Program

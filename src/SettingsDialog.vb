@@ -45,8 +45,7 @@ Public Class SettingsDialog
     ''' <summary>保存先フォルダのパス。</summary>
     Public Property OutputFolder As String
         Get
-            Dim text = If(txtOutputFolder.Text, String.Empty).Trim()
-            Return text
+            Return If(txtOutputFolder.Text, String.Empty).Trim()
         End Get
         Set(value As String)
             txtOutputFolder.Text = (If(value, String.Empty)).Trim()

@@ -922,9 +922,7 @@ Public NotInheritable Class CaptureService
         _isInitialized = False
 
         Try
-            If _webView Is Nothing Then
-                ' 何もしない
-            Else
+            If _webView IsNot Nothing Then
                 If _webView.CoreWebView2 IsNot Nothing Then
                     ' The handler is detached before the control is disposed so the disposed
                     ' control no longer references this instance.
